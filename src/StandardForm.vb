@@ -43,6 +43,7 @@ Public Class StandardForm
     End Property
 
     Public Sub New()
+        InitializeComponent()
         ShortCutControl = New Dictionary(Of Keys, Control)
         ' KeyPreview lets the form see key events before the focused control, which the
         ' Enter-to-Tab and shortcut handling rely on.
@@ -52,7 +53,7 @@ Public Class StandardForm
 
     Protected Overrides Sub OnKeyPress(ByVal e As System.Windows.Forms.KeyPressEventArgs)
         If e.KeyChar = ControlChars.Cr Then
-            SendKeys.SendWait(ControlChars.Tab)
+            SendKeys.Send(ControlChars.Tab)
             ' The Enter is marked handled so the focused control does not also act on it.
             e.Handled = True
         End If
