@@ -93,8 +93,10 @@ Public Class DateTimeTextBox
         End If
         Me.dtpDate.Value = current
         Me.dtpDate.Focus()
-        ' Alt+Down opens the picker's drop-down calendar, so the picker must have focus first.
-        SendKeys.SendWait("%{DOWN}")
+        ' F4 opens the picker's drop-down calendar, so the picker must have focus first. The key
+        ' goes to the picker as a WM_KEYDOWN (&H100), since SendKeys cannot send F4 under Mono.
+        Dim f4 As Message = Message.Create(Me.dtpDate.Handle, &H100, New IntPtr(Keys.F4), IntPtr.Zero)
+        Me.dtpDate.WindowTarget.OnMessage(f4)
     End Sub
 
 
