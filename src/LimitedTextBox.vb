@@ -151,7 +151,7 @@ Public Class LimitedTextBox
     ''' <summary>
     ''' Filtering runs before the base call so TextChanged subscribers see filtered text.
     ''' Reassigning Text inside a filter re-enters here once; the second pass finds nothing to
-    ''' remove and stops. Money and Manual are not filtered here, only at key press.
+    ''' remove and stops. Money is not filtered here, only at key press.
     ''' </summary>
     Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
         Select Case Me.InputTextType
@@ -159,6 +159,8 @@ Public Class LimitedTextBox
                 NumericTextBox_TextChanged(Me, e)
             Case TextType.AlphaNumeric, TextType.HalfChar
                 SingleByteTextBox_TextChanged(Me, e)
+            Case TextType.Manual
+                ManualPatternTextBox_TextChanged(Me, e)
         End Select
         MyBase.OnTextChanged(e)
     End Sub
@@ -196,6 +198,7 @@ Public Class LimitedTextBox
                             Me.SelectedText = clipText.Substring(0, addLen)
                         End If
                     End If
+                    e.SuppressKeyPress = True
             End Select
         End If
 
