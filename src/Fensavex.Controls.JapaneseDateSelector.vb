@@ -245,7 +245,7 @@ Partial Public Class JapaneseDateSelector
     ' Without both bounds the year list falls back to 1 to 99.
     If era.StartDate.HasValue AndAlso era.EndDate.HasValue Then
       Dim d As Date = CType(era.StartDate, Date)
-      While d < CType(era.EndDate, Date)
+      While d.Year < CType(era.EndDate, Date).Year
         d = d.AddYears(1)
         maxYear += 1
       End While
