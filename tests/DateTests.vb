@@ -1,17 +1,6 @@
 Imports System.Threading.Tasks
 
 Public Class DateTests
-    Private Shared Function Host(ParamArray controls() As Control) As Form
-        Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(10, 10), .Size = New Size(300, 300)}
-        Dim y = 0
-        For Each c In controls
-            c.Top = y
-            y += 40
-        Next
-        f.Controls.AddRange(controls)
-        Return f
-    End Function
-
     ''' <summary>The popup calendar that the control opened; Nothing while none is open.</summary>
     Private Shared Function Popup() As MonthCalendar
         Return Application.OpenForms.Cast(Of Form).SelectMany(Function(f) f.Controls.OfType(Of MonthCalendar)).FirstOrDefault()

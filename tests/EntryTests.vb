@@ -1,15 +1,6 @@
 Imports System.Threading.Tasks
 
 Public Class EntryTests
-    Private Shared Function Host(ParamArray controls() As Control) As Form
-        Dim f As New Form
-        For i = 0 To controls.Length - 1
-            controls(i).Top = i * 40
-        Next
-        f.Controls.AddRange(controls)
-        Return f
-    End Function
-
     Private Shared Function Part(selector As JapaneseDateSelector, name As String) As ComboBox
         Return DirectCast(selector.Controls(name), ComboBox)
     End Function

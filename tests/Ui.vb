@@ -5,6 +5,18 @@ Imports System.Threading.Tasks
 ''' real X key and mouse events (xdotool) sent to the X display that Xvfb serves.
 ''' </summary>
 Module Ui
+    ''' <summary>A caller's form with the controls one under another.</summary>
+    Function Host(ParamArray controls() As Control) As Form
+        Dim f As New Form With {.StartPosition = FormStartPosition.Manual, .Location = New Point(10, 10), .Size = New Size(300, 300)}
+        Dim y = 0
+        For Each c In controls
+            c.Top = y
+            y += 40
+        Next
+        f.Controls.AddRange(controls)
+        Return f
+    End Function
+
     Sub Xdo(args As String)
         Using p = Diagnostics.Process.Start("xdotool", args)
             p.WaitForExit()
