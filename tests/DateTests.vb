@@ -122,7 +122,7 @@ Public Class DateTests
                                       Assert.Equal(expected.ToString("yyyy年MM月dd日"), box.Text)
                                       ' A click outside closes the drop-down.
                                       Await Click(other)
-                                        End Function)
+                                  End Function)
         Next
     End Sub
 
