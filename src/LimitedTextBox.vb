@@ -184,6 +184,7 @@ Public Class LimitedTextBox
                         Me.Text = Me.Text.Remove(start, removeLen)
                         Me.SelectionStart = start
                     End If
+                    e.SuppressKeyPress = True
                 Case Keys.V
                     Dim clipText As String = Clipboard.GetText
                     ' Room for pasted text is MaxLength minus the current length plus the

@@ -188,7 +188,7 @@ Public Class EntryTests
     End Sub
 
     <Fact>
-    Public Sub LimitedTextBoxPastesOnceAndNothingIntoAFullBox()
+    Public Sub LimitedTextBoxCutsAndPastesOnceAndNothingIntoAFullBox()
         Dim box As New LimitedTextBox With {.MaxLength = 5}
         Run(Host(box), Async Function()
                            Clipboard.SetText("ab")
@@ -201,6 +201,9 @@ Public Class EntryTests
                            box.Select(5, 0)
                            Await Press("ctrl+v")
                            Assert.Equal("12345", box.Text)
+                           box.Select(0, 2)
+                           Await Press("ctrl+x")
+                           Assert.Equal(("345", "12"), (box.Text, Clipboard.GetText()))
                        End Function)
     End Sub
 
