@@ -313,10 +313,10 @@ Public Class LimitedTextBox
                     End If
                     Me.Text = Me.GetFormattedString(value)
                     ' Only Money changes color; the current color is captured right before
-                    ' switching to MinusColor.
+                    ' switching to MinusColor, unless MinusColor is already shown.
                     If Me.InputTextType = TextType.Money Then
                         If value < 0 Then
-                            _foreColor = Me.ForeColor
+                            If Me.ForeColor <> Me.MinusColor Then _foreColor = Me.ForeColor
                             Me.ForeColor = Me.MinusColor
                         Else
                             Me.ForeColor = _foreColor
@@ -456,12 +456,13 @@ Public Class LimitedTextBox
         ' Unlike OnLeave, no MinValue/MaxValue clamping is applied, and nothing happens when
         ' FormatString is empty or the text is not numeric.
         If Me.FormatString <> "" AndAlso IsNumeric(Me.Text) Then
-            Me.Text = Me.GetFormattedString(CDec(Me.Text))
-            ' The sign is read back from the formatted text, not from the value before formatting.
+            ' The sign is taken from the value before formatting, since a FormatString with
+            ' literal text or a percent sign gives text that does not parse back.
             Dim val As Decimal = CDec(Me.Text)
+            Me.Text = Me.GetFormattedString(val)
             If Me.InputTextType = TextType.Money Then
                 If val < 0 Then
-                    _foreColor = Me.ForeColor
+                    If Me.ForeColor <> Me.MinusColor Then _foreColor = Me.ForeColor
                     Me.ForeColor = Me.MinusColor
                 Else
                     Me.ForeColor = _foreColor

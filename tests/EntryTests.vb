@@ -132,6 +132,8 @@ Public Class EntryTests
                                      Assert.Equal("-1,234", money.Text)
                                      Assert.Equal(Color.Red, money.ForeColor)
                                      money.Focus()
+                                     Await Press("Tab")
+                                     money.Focus()
                                      money.Text = "5"
                                      Await Press("Tab")
                                      Assert.Equal(normal, money.ForeColor)
@@ -157,11 +159,16 @@ Public Class EntryTests
                                      Assert.Equal("-1.5", number.Text)
                                      money.Text = "-40000"
                                      money.Format()
+                                     money.Format()
                                      Assert.Equal("-40,000", money.Text)
                                      Assert.Equal(Color.Red, money.ForeColor)
                                      money.Text = "0"
                                      money.Format()
                                      Assert.Equal(normal, money.ForeColor)
+                                     money.FormatString = "#,0円"
+                                     money.Text = "-5"
+                                     money.Format()
+                                     Assert.Equal(("-5円", Color.Red), (money.Text, money.ForeColor))
                                  End Function)
     End Sub
 
