@@ -175,7 +175,11 @@ Partial Public Class JapaneseDateSelector
         Me.cmbDay.Text = ""
       Else
         Dim d As Date = CType(value, Date).Date
-        For Each era As EraInfo In Me.EraList
+        ' A date that no era covers leaves the boxes empty.
+        Me.Value = Nothing
+        ' The list is sorted by start date, so going backwards the latest era that has begun by d
+        ' comes first; an era without an end date ends where a later one begins.
+        For Each era As EraInfo In Enumerable.Reverse(Me.EraList)
           Dim s As Date = If(era.StartDate.HasValue, CType(era.StartDate, Date), Date.MaxValue)
           Dim e As Date = If(era.EndDate.HasValue, CType(era.EndDate, Date), Date.MaxValue)
 
@@ -214,12 +218,23 @@ Partial Public Class JapaneseDateSelector
       Dim day As Integer = CInt(Me.cmbDay.Text)
       Dim s As String = String.Format("{0}{1}年{2}月{3}日", era, year, month, day)
 
-      If IsDate(s) Then
-        Return CDate(s)
-      End If
-      Return Nothing
+      Return ParseEraDate(s)
     End Get
   End Property
+
+  ''' <summary>
+  ''' Reads era text with the current culture, or in the Japanese calendar where the current
+  ''' culture has no Japanese eras; Nothing when neither reads it.
+  ''' </summary>
+  Private Shared Function ParseEraDate(ByVal s As String) As Date?
+    Dim d As Date
+    If IsDate(s) Then
+      Return CDate(s)
+    ElseIf Date.TryParse(s, JapaneseCulture, DateTimeStyles.None, d) Then
+      Return d
+    End If
+    Return Nothing
+  End Function
 
   Private Sub EraList_Removed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _EraList.Removed
     ReloadEra()
@@ -371,8 +386,8 @@ Partial Public Class JapaneseDateSelector
       Dim month As Integer = CInt(If(Me.cmbMonth.SelectedItem, Me.cmbMonth.Text))
 
       Dim s As String = String.Format("{0}{1}年{2}月{3}日", era, year, month, 1)
-      If IsDate(s) Then
-        Dim oneMonth As Date = CDate(s)
+      If ParseEraDate(s).HasValue Then
+        Dim oneMonth As Date = ParseEraDate(s).Value
         Dim nextMonth As Date = oneMonth.AddMonths(1)
         ' The first of the next month minus one day gives the last day; February in a leap year
         ' gives 29.

@@ -15,7 +15,8 @@ Public Class EntryTests
         Run(Host(selector), Async Function()
                                 selector.AddEra("令和", #5/1/2019#)
                                 selector.AddEra("平成", #1/8/1989#, #4/30/2019#)
-                                Assert.Equal({"", "平成", "令和"}, selector.EraList.Select(Function(era) era.Name))
+                                selector.AddEra("昭和", #12/25/1926#)
+                                Assert.Equal({"", "昭和", "平成", "令和"}, selector.EraList.Select(Function(era) era.Name))
                                 selector.Value = #3/15/2020#
                                 Assert.Equal("令和 2 3 15", Shown(selector))
                                 Assert.Equal(#3/15/2020#, selector.Value.Value)
@@ -26,6 +27,15 @@ Public Class EntryTests
                                 Part(selector, "cmbMonth").Text = "2"
                                 Part(selector, "cmbDay").Text = "30"
                                 Assert.Null(selector.Value)
+                                ' A current culture with no Japanese eras.
+                                Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+                                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+                                Try
+                                    selector.Value = #2/15/2021#
+                                    Assert.Equal((#2/15/2021#, 28), (selector.Value.Value, Part(selector, "cmbDay").Items.Count))
+                                Finally
+                                    Threading.Thread.CurrentThread.CurrentCulture = culture
+                                End Try
                                 Await Task.Yield()
                             End Function)
     End Sub
