@@ -105,9 +105,11 @@ Public Class CalendarTextBox
     End Property
     Public ReadOnly Property IsDate As Boolean
         Get
-            ' Parsing uses the current culture, not selectedCulture. Text that does not parse
-            ' makes Value return Nothing.
-            Return Information.IsDate(txtDateTime.Text)
+            ' Text in DateFormat is read in selectedCulture's calendar, so an era year reads back as
+            ' the same date; other text is read with the current culture. Text that parses in
+            ' neither makes Value return Nothing.
+            Return Information.IsDate(txtDateTime.Text) OrElse (Me.selectedCulture IsNot Nothing AndAlso
+                DateTime.TryParseExact(txtDateTime.Text, Me.DateFormat, Me.selectedCulture, Globalization.DateTimeStyles.None, Nothing))
         End Get
     End Property
     Public Overloads Property Text As String
@@ -125,6 +127,11 @@ Public Class CalendarTextBox
     Public Property Value As DateTime?
         Get
             If Me.IsDate Then
+                Dim d As DateTime
+                If Me.selectedCulture IsNot Nothing AndAlso
+                    DateTime.TryParseExact(Me.Text, Me.DateFormat, Me.selectedCulture, Globalization.DateTimeStyles.None, d) Then
+                    Return d
+                End If
                 Return CDate(Me.Text)
             Else
                 Return Nothing
@@ -187,7 +194,7 @@ Public Class CalendarTextBox
             ' The check runs after Show, when the auto-sized popup has its height. On overflow,
             ' the popup moves above the control. Example: control height 23, popup height 162,
             ' popup top 723 becomes 723 - 185 = 538.
-            If WorkingArea.Height < Me.calendar.Bottom Then
+            If WorkingArea.Bottom < Me.calendar.Bottom Then
                 Me.calendar.Top -= Me.Height + Me.calendar.Height()
             End If
         End If

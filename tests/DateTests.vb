@@ -78,6 +78,12 @@ Public Class DateTests
                                         Assert.Equal("abc", box.Text)
                                         Assert.False(box.IsDate)
                                         Assert.Null(box.Value)
+                                        ' An era year without the era's name reads back in the era's calendar.
+                                        box.DateFormat = "y年M月d日"
+                                        box.Value = #4/1/2021#
+                                        box.Focus()
+                                        Await Press("Tab")
+                                        Assert.Equal(("3年4月1日", #4/1/2021#), (box.Text, box.Value.Value))
                                     End Function)
     End Sub
 
