@@ -31,12 +31,9 @@ Public Class DateTimeTextBox
             Return Me.txtDate.Text
         End Get
         Set(ByVal value As String)
-            Dim prev As String = Me.txtDate.Text
+            ' ValueChanged comes from the text box's TextChanged, so it is raised only when the
+            ' text actually differs.
             Me.txtDate.Text = value
-
-            ' ValueChanged is raised only when the text actually differs.
-            If prev = value Then Exit Property
-            RaiseEvent ValueChanged(Me, New EventArgs)
         End Set
     End Property
 
@@ -107,7 +104,7 @@ Public Class DateTimeTextBox
     Private Sub dtpDate_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.Leave
         RemoveHandler dtpDate.ValueChanged, AddressOf dtpDate_ValueChanged
     End Sub
-    Private Sub dtpDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpDate.ValueChanged
+    Private Sub dtpDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Text = Me.dtpDate.Value.ToString(Me.MaskedFormat)
     End Sub
 
@@ -122,7 +119,7 @@ Public Class DateTimeTextBox
     Public Overridable Sub OnTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Textchanged
     End Sub
 
-    Private Sub mtbDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mtbDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
         RaiseEvent ValueChanged(Me, e)
     End Sub
 
@@ -163,5 +160,6 @@ Public Class DateTimeTextBox
 
     Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
         RaiseEvent Textchanged(Me, New EventArgs)
+        MyBase.OnTextChanged(e)
     End Sub
 End Class

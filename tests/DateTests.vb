@@ -144,7 +144,15 @@ Public Class DateTests
                                         Assert.Equal("2024年03月15日", box.Text)
                                         Assert.Equal("20240315", box.UnmaskedText)
                                         box.Text = "2024年03月15日"
-                                        Assert.Equal(1, changes)
+                                        ' Each typed digit and the rewrite on leaving.
+                                        Assert.Equal(7, changes)
+                                        box.MaskedFormat = "yyyy/MM/dd"
+                                        box.Text = ""
+                                        changes = 0
+                                        box.Focus()
+                                        Await Type("2024/03/16")
+                                        Await Press("Tab")
+                                        Assert.Equal(("2024/03/16", 10), (box.Text, changes))
                                         box.ReadOnly = True
                                         Assert.False(box.Controls.OfType(Of DateTimePicker).Single().Enabled)
                                         Assert.False(box.Controls.OfType(Of Button).Single().Enabled)
