@@ -149,6 +149,12 @@ Public Class LimitedTextBox
     Private _foreColor As Color = Me.ForeColor
 
     ''' <summary>
+    ''' Holds the value last formatted, so text that a FormatString with literal text made
+    ''' unparsable still reads back as that value on leaving.
+    ''' </summary>
+    Private _formattedValue As Decimal = 0
+
+    ''' <summary>
     ''' Filtering runs before the base call so TextChanged subscribers see filtered text.
     ''' Reassigning Text inside a filter re-enters here once; the second pass finds nothing to
     ''' remove and stops. Money is not filtered here, only at key press.
@@ -300,18 +306,20 @@ Public Class LimitedTextBox
 
     Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
         Select Case Me.InputTextType
-            ' Text that parses is clamped into MinValue..MaxValue and reformatted; anything else,
-            ' including an empty box, ends up empty. With the default range, 40000 becomes 32767.
+            ' Text that parses, or the box's own formatted text, is clamped into MinValue..MaxValue
+            ' and reformatted; anything else, including an empty box, ends up empty. With the
+            ' default range, 40000 becomes 32767.
             Case TextType.Integer, TextType.UnsignedInteger, TextType.Decimal, TextType.UnsignedDecimal, TextType.Money
                 Dim str As String = Me.Text
-                Dim value As Decimal = 0
-                If NumericTryParse(str, value) Then
+                Dim value As Decimal = _formattedValue
+                If NumericTryParse(str, value) OrElse (str <> "" AndAlso str = Me.GetFormattedString(value)) Then
                     If value < Me.MinValue Then
                         value = Me.MinValue
                     ElseIf Me.MaxValue < value Then
                         value = Me.MaxValue
                     End If
                     Me.Text = Me.GetFormattedString(value)
+                    _formattedValue = value
                     ' Only Money changes color; the current color is captured right before
                     ' switching to MinusColor, unless MinusColor is already shown.
                     If Me.InputTextType = TextType.Money Then
@@ -460,6 +468,7 @@ Public Class LimitedTextBox
             ' literal text or a percent sign gives text that does not parse back.
             Dim val As Decimal = CDec(Me.Text)
             Me.Text = Me.GetFormattedString(val)
+            _formattedValue = val
             If Me.InputTextType = TextType.Money Then
                 If val < 0 Then
                     If Me.ForeColor <> Me.MinusColor Then _foreColor = Me.ForeColor

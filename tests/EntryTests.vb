@@ -151,6 +151,14 @@ Public Class EntryTests
                                      money.Focus()
                                      Await Press("Tab")
                                      Assert.Equal("", money.Text)
+                                     ' Text formatted with literal text is kept when the box is left again.
+                                     money.FormatString = "#,0円"
+                                     money.Focus()
+                                     Await Type("-1234")
+                                     Await Press("Tab")
+                                     money.Focus()
+                                     Await Press("Tab")
+                                     Assert.Equal(("-1,234円", Color.Red), (money.Text, money.ForeColor))
                                      number.Text = "-500"
                                      number.Format()
                                      Assert.Equal("-0500", number.Text)
