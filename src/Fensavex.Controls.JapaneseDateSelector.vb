@@ -386,9 +386,9 @@ Partial Public Class JapaneseDateSelector
       Dim month As Integer = CInt(If(Me.cmbMonth.SelectedItem, Me.cmbMonth.Text))
 
       Dim s As String = String.Format("{0}{1}年{2}月{3}日", era, year, month, 1)
-      If ParseEraDate(s).HasValue Then
-        Dim oneMonth As Date = ParseEraDate(s).Value
-        Dim nextMonth As Date = oneMonth.AddMonths(1)
+      Dim oneMonth As Date? = ParseEraDate(s)
+      If oneMonth.HasValue Then
+        Dim nextMonth As Date = oneMonth.Value.AddMonths(1)
         ' The first of the next month minus one day gives the last day; February in a leap year
         ' gives 29.
         Dim nextMonthLastDay As Date = nextMonth.AddDays(-1)
