@@ -88,7 +88,7 @@ Public Class CalendarTextBox
     <System.ComponentModel.Category("動作")> _
     Public Property SelectAndClose As Boolean
         Get
-            Return (Me._SelectAndClose)
+            Return Me._SelectAndClose
         End Get
         Set(value As Boolean)
             Me._SelectAndClose = value
@@ -96,7 +96,7 @@ Public Class CalendarTextBox
     End Property
     Public Property DateFormat As String
         Get
-            Return (Me._DateFormat)
+            Return Me._DateFormat
         End Get
         Set(value As String)
             Me._DateFormat = value
@@ -114,7 +114,7 @@ Public Class CalendarTextBox
     End Property
     Public Overloads Property Text As String
         Get
-            Return (Me.txtDateTime.Text)
+            Return Me.txtDateTime.Text
         End Get
         Set(value As String)
             txtDateTime.Text = value
@@ -157,7 +157,7 @@ Public Class CalendarTextBox
     Private _CultureType As CultureTypes = CultureTypes.English
     Public Property CultureType As CultureTypes
         Get
-            Return (Me._CultureType)
+            Return Me._CultureType
         End Get
         Set(value As CultureTypes)
             Me._CultureType = value
@@ -175,7 +175,7 @@ Public Class CalendarTextBox
     End Property
     Private selectedCulture As Globalization.CultureInfo = Nothing
 
-    Private Sub _btnShowCalendar_Click(sender As Object, e As EventArgs) Handles btnShowCalendar.Click
+    Private Sub btnShowCalendar_Click(sender As Object, e As EventArgs) Handles btnShowCalendar.Click
         ' Only one popup exists at a time, so a click while it is open does nothing. Text that is
         ' not a date is overwritten with the current date and time, which ensures Value.Value has
         ' a value.
@@ -195,7 +195,7 @@ Public Class CalendarTextBox
             ' the popup moves above the control. Example: control height 23, popup height 162,
             ' popup top 723 becomes 723 - 185 = 538.
             If WorkingArea.Bottom < Me.calendar.Bottom Then
-                Me.calendar.Top -= Me.Height + Me.calendar.Height()
+                Me.calendar.Top -= Me.Height + Me.calendar.Height
             End If
         End If
     End Sub
@@ -213,15 +213,15 @@ Public Class CalendarTextBox
     ''' <summary>
     ''' On leaving, a parsable entry is rewritten in DateFormat. Unparsable text is left as typed.
     ''' </summary>
-    Private Sub _txtDateTime_Leave(sender As Object, e As EventArgs) Handles txtDateTime.Leave
+    Private Sub txtDateTime_Leave(sender As Object, e As EventArgs) Handles txtDateTime.Leave
         Me.Format()
     End Sub
 
-    Private Sub _txtDateTime_Resize(sender As Object, e As EventArgs) Handles txtDateTime.Resize
+    Private Sub txtDateTime_Resize(sender As Object, e As EventArgs) Handles txtDateTime.Resize
         ' The minimum height is text box height + 4. The text box is centered vertically and sized
         ' to leave room for the button.
-        Me.MinimumSize = New Drawing.Size(0, (Me.txtDateTime.Height() + 4))
-        Me.txtDateTime.Top = (((Me.Height - Me.txtDateTime.Height()) / 2))
+        Me.MinimumSize = New Drawing.Size(0, Me.txtDateTime.Height + 4)
+        Me.txtDateTime.Top = (Me.Height - Me.txtDateTime.Height) / 2
         Me.txtDateTime.Width = Me.Width - Me.btnShowCalendar.Width
     End Sub
 
@@ -229,7 +229,7 @@ Public Class CalendarTextBox
         ' Value is set and then read back, so the event carries the date as parsed from the
         ' formatted text.
         Me.Value = e.Start
-        Dim ce = New DateChangeEventArgs(CType(Me.Value,DateTime))
+        Dim ce = New DateChangeEventArgs(CType(Me.Value, DateTime))
         RaiseEvent DateChanged(Me, ce)
     End Sub
 
