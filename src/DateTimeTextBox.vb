@@ -112,18 +112,18 @@ Public Class DateTimeTextBox
         Me.Height = Me.btnShowCalendar.Height
     End Sub
 
-    Private Sub MyCalendar_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub DateTimeTextBox_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         ' The control's height always follows the button's height.
         If Me.Height <> Me.btnShowCalendar.Height Then Me.Height = Me.btnShowCalendar.Height
     End Sub
     Public Overridable Sub OnTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Textchanged
     End Sub
 
-    Private Sub mtbDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
+    Private Sub RaiseValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
         RaiseEvent ValueChanged(Me, e)
     End Sub
 
-    Private Sub MyCalendar_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Enter
+    Private Sub DateTimeTextBox_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Enter
         Me.txtDate.Focus()
     End Sub
 
