@@ -219,9 +219,9 @@ Public Class BaseForm
     ''' 新規作成 2008/09/03
     ''' </history>
     Private Sub BaseForm_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-        ' Enter (character 13) is replaced by a Tab keystroke, so focus follows the tab order.
+        ' Enter (a carriage return) is replaced by a Tab keystroke, so focus follows the tab order.
         ' Handled keeps the Enter character from reaching the focused control.
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             SendKeys.Send("{TAB}")
             e.Handled = True
         End If

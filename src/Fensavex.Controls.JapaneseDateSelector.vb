@@ -305,8 +305,8 @@ Partial Public Class JapaneseDateSelector
 
   Private Sub cmbDate_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles cmbYear.KeyPress, cmbMonth.KeyPress, cmbDay.KeyPress
     If e.KeyChar < "0"c OrElse "9"c < e.KeyChar Then
-      ' Backspace (Chr(8)) is let through so typed digits can be deleted.
-      If Not CStr(e.KeyChar) = Chr(8) Then
+      ' Backspace is let through so typed digits can be deleted.
+      If e.KeyChar <> ControlChars.Back Then
         e.Handled = True
       End If
     End If

@@ -55,7 +55,7 @@ Public Class LimitedTextBox
     ''' The range is applied only in OnLeave for numeric and Money types; typed text can lie outside
     ''' it until focus leaves.
     ''' </summary>
-    Private _minValue As Double = -32768
+    Private _minValue As Double = Short.MinValue
     <System.ComponentModel.Category("動作"), _
     System.ComponentModel.DefaultValue(0), _
     System.ComponentModel.Description("入力される値が数値型の場合の上限値")> _
@@ -68,7 +68,7 @@ Public Class LimitedTextBox
         End Set
     End Property
 
-    Private _maxValue As Double = 32767
+    Private _maxValue As Double = Short.MaxValue
     <System.ComponentModel.Category("動作"), _
     System.ComponentModel.DefaultValue(0), _
     System.ComponentModel.Description("入力される値が数値型の場合の下限値")> _
