@@ -342,8 +342,7 @@ Partial Public Class JapaneseDateSelector
     Next
   End Sub
 
-  Public Sub AddEra(ByVal name As String, ByVal startDate As Date? _
-                    )
+  Public Sub AddEra(ByVal name As String, ByVal startDate As Date?)
     AddEra(name, startDate, Nothing)
   End Sub
 

@@ -344,8 +344,7 @@ Public Class LimitedTextBox
         Try
             ' Any exception, including overflow or an empty string, returns False and leaves val
             ' unchanged.
-            Dim value As Decimal = CDec(str)
-            val = value
+            val = CDec(str)
             NumericTryParse = True
         Catch ex As Exception
             NumericTryParse = False

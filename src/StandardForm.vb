@@ -69,16 +69,16 @@ Public Class StandardForm
         ' always marked handled and skips the base handler, even when its control is none of the
         ' listed types.
         If ShortCutControl.ContainsKey(e.KeyData) Then
-            Dim se As Control = ShortCutControl.Item(e.KeyData)
+            Dim target As Control = ShortCutControl.Item(e.KeyData)
             Select Case True
-                Case TypeOf se Is ComboBox
-                    se.Focus()
-                    DirectCast(se, ComboBox).DroppedDown = True
-                Case TypeOf se Is Button
-                    DirectCast(se, Button).PerformClick()
-                Case TypeOf se Is DataGridView
-                    DirectCast(se, DataGridView).Focus()
-                    DirectCast(se, DataGridView).Select()
+                Case TypeOf target Is ComboBox
+                    target.Focus()
+                    DirectCast(target, ComboBox).DroppedDown = True
+                Case TypeOf target Is Button
+                    DirectCast(target, Button).PerformClick()
+                Case TypeOf target Is DataGridView
+                    target.Focus()
+                    target.Select()
             End Select
             e.Handled = True
         Else
